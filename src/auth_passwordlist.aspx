@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" Debug="true" ViewStateEncryptionMode="Always" CodeFile="auth_passwordlist.aspx.vb" Inherits="passwords_auth_auth_passwordlist" %>
+<%@ Page Language="VB" AutoEventWireup="false" Debug="true" ViewStateEncryptionMode="Always" CodeBehind="auth_passwordlist.aspx.vb" Inherits="passwords_auth_auth_passwordlist" %>
 
 <!DOCTYPE html>
 
