@@ -33,7 +33,7 @@ Partial Public Class passwords_auth_auth_passwordlist
 
     Public Sub QueryAuthenticationOptions()
         Dim PageToRedirectTo As String = ""
-        Dim TooltipText As String = ""
+        Dim RedirectQueryString As String = ""
         Dim PerSession As Boolean
         Dim AuthenticationType As Integer
         Dim dt As New DataTable
@@ -51,46 +51,46 @@ Partial Public Class passwords_auth_auth_passwordlist
 
                 AuthenticationType = CInt(dr("AuthenticationType"))
                 PerSession = CBool(dr("AuthenticationPerSession"))
-                TooltipText += "?" & Request.QueryString.ToString
+                RedirectQueryString += "?" & Request.QueryString.ToString
 
-                If Not TooltipText.Contains("SortSeed") Then
-                    TooltipText += "&SortSeed=" & Passwordstate.Crypto.XOREncryption("9119", dr("PasswordListID").ToString)
+                If Not RedirectQueryString.Contains("SortSeed") Then
+                    RedirectQueryString += "&SortSeed=" & Passwordstate.Crypto.XOREncryption("9119", dr("PasswordListID").ToString)
                 End If
 
                 Select Case AuthenticationType
                     Case 0
-                        PageToRedirectTo = "/passwords/shared/viewpasswords.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/shared/viewpasswords.aspx" & RedirectQueryString
                     Case 1
-                        PageToRedirectTo = "/passwords/auth/password.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/password.aspx" & RedirectQueryString
                     Case 2
-                        PageToRedirectTo = "/passwords/auth/ad.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/ad.aspx" & RedirectQueryString
                     Case 3
-                        PageToRedirectTo = "/passwords/auth/scramble.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/scramble.aspx" & RedirectQueryString
                     Case 4
-                        PageToRedirectTo = "/passwords/auth/forms.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/forms.aspx" & RedirectQueryString
                     Case 5
-                        PageToRedirectTo = "/passwords/auth/google.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/google.aspx" & RedirectQueryString
                     Case 6
-                        PageToRedirectTo = "/passwords/auth/securid.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/securid.aspx" & RedirectQueryString
                     Case 7
-                        PageToRedirectTo = "/passwords/auth/temppincode.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/temppincode.aspx" & RedirectQueryString
                     Case 8
-                        PageToRedirectTo = "/passwords/auth/authanvil.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/authanvil.aspx" & RedirectQueryString
                     Case 9
-                        PageToRedirectTo = "/passwords/auth/duo.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/duo.aspx" & RedirectQueryString
                     Case 10
-                        PageToRedirectTo = "/passwords/auth/safenet.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/safenet.aspx" & RedirectQueryString
                     Case 11
-                        PageToRedirectTo = "/passwords/auth/otp.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/otp.aspx" & RedirectQueryString
                     Case 12
-                        PageToRedirectTo = "/passwords/auth/radius.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/auth/radius.aspx" & RedirectQueryString
                 End Select
 
                 ' Ordered this way so the check *after* the switch above can force the page through the sessionized state,
                 ' regardless of what AuthType is set for this Password List
                 If PerSession = True Then
                     If Session("PasswordListAuthenticated_" & Session("PasswordListID")) = True Then
-                        PageToRedirectTo = "/passwords/shared/viewpasswords.aspx" & TooltipText
+                        PageToRedirectTo = "/passwords/shared/viewpasswords.aspx" & RedirectQueryString
                     End If
                 End If
 
