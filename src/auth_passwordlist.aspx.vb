@@ -36,7 +36,7 @@ Partial Public Class passwords_auth_auth_passwordlist
         Dim RedirectQueryString As String = ""
         Dim PerSession As Boolean
         Dim AuthenticationType As Integer
-        Dim dt As New DataTable
+        Dim dt As DataTable
 
         dt = PasswordList.QueryPasswordListAccess({CStr(Session("PasswordListID"))})
 
